@@ -38,8 +38,10 @@ namespace ContentManager.Configuration
 
             // A file without a Types root or a Type lacking Folder or Extension throws here,
             // inside the static constructor, and the class becomes unusable.
+            // GlobalInfo.LookUp may build GlobalInfo.Dict here, which takes its lists through
+            // GetSupportedExt; filling ExtDict itself fills those same lists.
             ExtDict = doc["Types"].SelectNodes("Type").Cast<XmlElement>().Aggregate(
-                new ValueDictionary<GlobalTypes.eType, IList<string>>(),
+                ExtDict,
                 (dict, element) =>
                 {
                     KeyValuePair<GlobalTypes.eType, string> result =
@@ -63,13 +65,13 @@ namespace ContentManager.Configuration
 
         public static IList<string> GetSupportedExt(GlobalTypes.eType type)
         {
-            if (ExtDict.ContainsKey(type))
+            if (!ExtDict.ContainsKey(type))
             {
-                // Returns the stored list itself, so changes by the caller alter the shared map.
-                return ExtDict[type];
+                ExtDict.Add(type, new List<string>());
             }
 
-            return new List<string>();
+            // Returns the stored list itself, so changes by the caller alter the shared map.
+            return ExtDict[type];
         }
 
         public static bool IsExtSupported(GlobalTypes.eType type, string ext)
