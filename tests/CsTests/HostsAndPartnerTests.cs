@@ -1,5 +1,6 @@
 using System;
 using System.Configuration;
+using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using OBTARIX.Configuration;
@@ -18,6 +19,26 @@ namespace CsTests
             Assert.True(D_Partner.Configuration.Config.LogMsg);
             Assert.Equal("1", D_Partner.Configuration.Config.ShowMsg);
             Assert.Equal("0", D_Partner.Configuration.Config.IsOpens);
+        }
+
+        [Fact]
+        public void ExampleReadsTkNoFromHwphoneBesideTheProgram()
+        {
+            string folder = AppDomain.CurrentDomain.BaseDirectory.Replace(Path.Combine("tests", "CsTests"), Path.Combine("examples", "Example"));
+            ProcessStartInfo start = new ProcessStartInfo("mono", "\"" + Path.Combine(folder, "Example.exe") + "\"")
+            {
+                UseShellExecute = false,
+                RedirectStandardOutput = true,
+                WorkingDirectory = Path.GetTempPath()
+            };
+            start.EnvironmentVariables["MONO_IOMAP"] = "all";
+            using (Process example = Process.Start(start))
+            {
+                string output = example.StandardOutput.ReadToEnd();
+                example.WaitForExit();
+                Assert.Equal(0, example.ExitCode);
+                Assert.Contains("TkNo: TK-20261215", output);
+            }
         }
 
         private static HostConfig OpenHosts(string hosts)
