@@ -79,8 +79,7 @@ Public Class ReadWriteConfigTests
         Assert.Equal(moment, s.GetDateTime("date"))
         Assert.Equal(Color.FromArgb(128, 10, 20, 30).ToArgb(), s.GetColor("color").ToArgb())
         Assert.Equal(New Size(3, 4), s.GetSize("size"))
-        Dim p As Point = s.GetPoint("point")
-        Assert.Equal(New Point(5, 6), p)
+        Assert.Equal(Of Object)(New Point(5, 6), s.GetPoint("point"))
         Dim description As String = Nothing
         Assert.Equal({"a", "b", "c"}, s.GetStringArray("list", description))
         Assert.Equal("letters", description)
@@ -148,21 +147,37 @@ Public Class ReadWriteConfigTests
 
     <Fact>
     Public Sub EncryptedFileReadsBackOnlyUnderItsKey()
+        For Each key As String In {StrongKey, "中文密码很长很长的钥匙"}
+            Dim file As String = NewTempPath("crypted.xml")
+            Dim cfg As New ReadWriteConfig(file, True, key)
+            cfg("S").Set("user", "alice")
+            cfg.Save()
+
+            Assert.DoesNotContain("alice", System.IO.File.ReadAllText(file))
+            Dim doc As New XmlDocument()
+            Assert.ThrowsAny(Of XmlException)(Sub() doc.Load(file))
+            Assert.Equal("alice", Open(file, True, key)("S").Get("user"))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub UnreadableFileIsReportedNotReplaced()
         Dim file As String = NewTempPath("crypted.xml")
         Dim cfg As New ReadWriteConfig(file, True, StrongKey)
         cfg("S").Set("user", "alice")
         cfg.Save()
-
-        Assert.DoesNotContain("alice", System.IO.File.ReadAllText(file))
-        Dim doc As New XmlDocument()
-        Assert.ThrowsAny(Of XmlException)(Sub() doc.Load(file))
+        Assert.ThrowsAny(Of Exception)(Function() Open(file, True, "An0ther$trongKey-9876543"))
         Assert.Equal("alice", Open(file, True, StrongKey)("S").Get("user"))
-        Assert.Null(Open(file, True, "An0ther$trongKey-9876543")("S").Get("user"))
+
+        Dim damaged As String = NewTempPath("damaged.xml")
+        System.IO.File.WriteAllText(damaged, "<Config><section name=""S"">")
+        Assert.ThrowsAny(Of XmlException)(Function() Open(damaged))
     End Sub
 
     <Fact>
-    Public Sub WeakKeyIsRefused()
+    Public Sub WeakOrMissingKeyIsRefused()
         Assert.Throws(Of Exception)(Function() New ReadWriteConfig(NewTempPath("weak.xml"), True, New String("a"c, 24)))
+        Assert.Throws(Of ArgumentNullException)(Function() New ReadWriteConfig(NewTempPath("nokey.xml"), True))
     End Sub
 
     <Fact>

@@ -257,13 +257,13 @@ GoOnGetSize:
         End Try
     End Function
 
-    Function GetPoint(ByVal key As String, Optional ByVal defval As Object = Nothing) As Size
+    Function GetPoint(ByVal key As String, Optional ByVal defval As Object = Nothing) As Point
         Try
             Dim _itemnode As XmlNode = _node.SelectSingleNode("item[@key='" + key + "']")
             If _itemnode Is Nothing Then Return defval Else GoTo GoOnGetPoint
 GoOnGetPoint:
-            Dim tmp As New Size
-            Dim sz As Size = New Size(New Point(CInt(GetAttribute(_itemnode, "x")), CInt(GetAttribute(_itemnode, "y"))))
+            Dim tmp As New Point
+            Dim sz As Point = New Point(CInt(GetAttribute(_itemnode, "x")), CInt(GetAttribute(_itemnode, "y")))
             tmp = sz
             Return tmp
         Catch ex As Exception
@@ -379,8 +379,7 @@ GoOnGetPoint:
             If encstr.Length > 0 Then
                 Dim bits() As Byte = Convert.FromBase64String(encstr)
                 Dim mem As New MemoryStream(bits)
-                Dim b As New Bitmap(mem)
-                mem.Close() : mem = Nothing
+                Dim b As New Bitmap(mem) 'the bitmap keeps reading mem, so mem stays open
                 Return b
             Else
                 Return Nothing
@@ -474,7 +473,7 @@ GoOnGetPoint:
     Private Sub AppendAttribute(ByVal node As XmlNode, ByVal attrname As String, ByVal value As String)
         Dim attr As XmlAttribute = node.Attributes(attrname)
 
-        If value.Length > 0 Then
+        If Not String.IsNullOrEmpty(value) Then
             If attr Is Nothing Then
                 attr = _doc.CreateAttribute(attrname)
                 attr.Value = value

@@ -5,7 +5,6 @@ Namespace Alsavan.Configuration.IO
 Friend Class CryptDecrypt
     Private _iv() As Byte = {&H41, &H6E, &H44, &H1A, &H45, &HB2, &HC8, &HDB}
     ':   keys must be 24 uppercase or lowercase and numeric letters long (three times 8 keys, where each key should be max 40 bits long).
-    Private _defkey() As Byte = {&H10, &H11, &H12, &H13, &H14, &H15, &H16, &H17, &H18, &H19, &H1A, &H1B, &H1C, &H1D, &H1E, &H1F, &H20, &H21, &H22, &H23, &H24, &H25, &H26, &H27}
 
     Private Function TripleDES_Encrypt(ByVal buffer() As Byte, ByVal key As Byte()) As Byte()
         'the "key" must be an array of 24 bytes.
@@ -34,7 +33,7 @@ Friend Class CryptDecrypt
             csEncryptMD5.Close()
             Return enc_data
         Catch ex As Exception
-            Return Nothing
+            Throw
         End Try
     End Function
 
@@ -135,9 +134,9 @@ Friend Class CryptDecrypt
         Dim key_b() As Byte = ConvertKeyToByteArray(key)
         CheckIfIsWeakKey(key)
 
-        Dim fs As New FileStream(filename, FileMode.Create, FileAccess.Write, FileShare.ReadWrite)
-
         Dim bits() As Byte = TripleDES_Encrypt(memsrm.ToArray, key_b)
+
+        Dim fs As New FileStream(filename, FileMode.Create, FileAccess.Write, FileShare.ReadWrite)
 
         memsrm = New MemoryStream(bits)
 
@@ -149,9 +148,9 @@ Friend Class CryptDecrypt
     Public Function ConvertKeyToByteArray(ByVal key As String) As Byte()
         Dim tmp() As Byte, ue As New UTF8Encoding
         If Not key Is Nothing Then
-            tmp = ue.GetBytes((key & "xxxxxxxxxxxxxxxxxxxxxxxx").Substring(0, 24))
+            tmp = ue.GetBytes(key & "xxxxxxxxxxxxxxxxxxxxxxxx") : ReDim Preserve tmp(23)
         Else
-            tmp = _defkey
+            Throw New ArgumentNullException("key")
         End If
         ue = Nothing
         Return tmp

@@ -20,7 +20,7 @@ Public Class ReadWriteConfig
     ''' <param name="crypted">是否启用加密功能</param>
     ''' <param name="toplevelelementname">顶层根节点名称</param>
     ''' <param name="cryptkey">密码</param>
-    Public Sub New(ByVal filename As String, ByVal crypted As Boolean, Optional ByVal cryptkey As String = "defaultkey", Optional ByVal toplevelelementname As String = "Config")
+    Public Sub New(ByVal filename As String, ByVal crypted As Boolean, Optional ByVal cryptkey As String = Nothing, Optional ByVal toplevelelementname As String = "Config")
         InternalNew(filename, crypted, cryptkey, toplevelelementname)
     End Sub
 
@@ -54,7 +54,7 @@ Public Class ReadWriteConfig
                     is_new_config = False
                 End If
             Catch ex As Exception
-                'do noting
+                Throw
             End Try
         End If
 
