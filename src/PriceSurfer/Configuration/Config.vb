@@ -566,8 +566,8 @@ Public Class Config
                         Case 0
                             Return "Windows 95"
                         Case 10
-                            strOSVer = osVer.Version.Revision.ToString
-                            If strOSVer = "2222A" Then
+                            strOSVer = osVer.Version.Build.ToString
+                            If strOSVer = "2222" Then
                                 Return "Windows 98 Second Edition"
                             Else
                                 Return "Windows 98"
