@@ -29,8 +29,10 @@ namespace Example
             Console.WriteLine("ContentManager: " + AppConfig.Title + " " + AppConfig.Version
                 + ", images: " + string.Join(" ", FileExts.GetSupportedExt(GlobalTypes.eType.Images)));
 
-            Console.WriteLine("D_Partner: PageSize " + D_Partner.Configuration.Config.PageSize
-                + ", TimeOut " + D_Partner.Configuration.Config.TimeOut + ", TkNo: " + D_Partner.Configuration.Config.TkNo);
+            Console.WriteLine("D_Partner: APReceiveTimeOut " + D_Partner.Configuration.Config.APReceiveTimeOut
+                + ", PageSize " + D_Partner.Configuration.Config.PageSize + ", TimeOut " + D_Partner.Configuration.Config.TimeOut
+                + ", LogMsg " + D_Partner.Configuration.Config.LogMsg + ", ShowMsg " + D_Partner.Configuration.Config.ShowMsg
+                + ", IsOpens " + D_Partner.Configuration.Config.IsOpens + ", TkNo: " + D_Partner.Configuration.Config.TkNo);
 
             HostConfig monitor = (HostConfig)System.Configuration.ConfigurationManager.GetSection("monitor");
             foreach (Host host in monitor.hostCollect)

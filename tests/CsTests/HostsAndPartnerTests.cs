@@ -11,18 +11,15 @@ namespace CsTests
     public class HostsAndPartnerTests
     {
         [Fact]
-        public void PartnerSettingsComeFromTheProgramsConfig()
+        public void PartnerConfigReportsAMissingHwphone()
         {
-            Assert.Equal("30", D_Partner.Configuration.Config.APReceiveTimeOut);
-            Assert.Equal(20, D_Partner.Configuration.Config.PageSize);
-            Assert.Equal(60, D_Partner.Configuration.Config.TimeOut);
-            Assert.True(D_Partner.Configuration.Config.LogMsg);
-            Assert.Equal("1", D_Partner.Configuration.Config.ShowMsg);
-            Assert.Equal("0", D_Partner.Configuration.Config.IsOpens);
+            // The test host's folder holds no hwphone.txt.
+            Exception error = Assert.Throws<TypeInitializationException>(() => D_Partner.Configuration.Config.PageSize);
+            Assert.IsType<FileNotFoundException>(Assert.IsType<ConfigurationErrorsException>(error.InnerException).InnerException);
         }
 
         [Fact]
-        public void ExampleReadsTkNoFromHwphoneBesideTheProgram()
+        public void ExampleReadsItsSettingsAndTkNoFromHwphoneBesideTheProgram()
         {
             string folder = AppDomain.CurrentDomain.BaseDirectory.Replace(Path.Combine("tests", "CsTests"), Path.Combine("examples", "Example"));
             ProcessStartInfo start = new ProcessStartInfo("mono", "\"" + Path.Combine(folder, "Example.exe") + "\"")
@@ -37,7 +34,8 @@ namespace CsTests
                 string output = example.StandardOutput.ReadToEnd();
                 example.WaitForExit();
                 Assert.Equal(0, example.ExitCode);
-                Assert.Contains("TkNo: TK-20261215", output);
+                Assert.Contains("D_Partner: APReceiveTimeOut 30, PageSize 20, TimeOut 60, LogMsg False, ShowMsg 1, IsOpens 1, TkNo: TK-20261215", output);
+                Assert.Contains("UFED Report Manager 1.8.5.0,", output);
             }
         }
 

@@ -75,12 +75,12 @@ namespace ContentManager.Configuration
                     {
                         try
                         {
-                            // With no version.ini, the entry assembly's version is used; Build is
-                            // always forced to 0 here rather than taken from the assembly.
+                            // With no version.ini, the entry assembly's major, minor and build numbers
+                            // give the first three parts; the fourth (Build here) is always 0.
                             AssemblyName assName = AssemblyName.GetAssemblyName(Assembly.GetEntryAssembly().Location);
                             Major = (uint)assName.Version.Major;
                             Minor = (uint)assName.Version.Minor;
-                            Revision = (uint)assName.Version.Revision;
+                            Revision = (uint)assName.Version.Build;
                             Build = 0;
                         }
                         catch (Exception)

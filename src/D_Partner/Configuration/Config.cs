@@ -92,8 +92,8 @@ namespace D_Partner.Configuration
 		}
 
 		/// <summary>
-		/// Any failure leaves the remaining fields at their defaults (null, 0, false), and later
-		/// settings and the file are skipped, since the parses run in order.
+		/// A missing appParams section, a malformed setting or an unreadable hwphone.txt throws,
+		/// so the first use of Config reports it.
 		/// </summary>
 		private Config()
 		{
@@ -108,8 +108,9 @@ namespace D_Partner.Configuration
                 this.isopens = this.values["IsOpens"];
                 this.ReadTxtData();
 			}
-			catch (Exception)
+			catch (Exception ex)
 			{
+				throw new ConfigurationErrorsException("The appParams settings or hwphone.txt could not be read.", ex);
 			}
 		}
 
