@@ -17,7 +17,7 @@ namespace CsTests
             Guid full = Guid.NewGuid(), visibleOnly = Guid.NewGuid(), enabledOnly = Guid.NewGuid(), none = Guid.NewGuid();
             string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".xml");
             File.WriteAllText(file, "<?xml version='1.0'?>\n<Body><Items>"
-                + Item(full, "True", "True") + Item(visibleOnly, "false", "true") + Item(enabledOnly, " true ", "False") + Item(none, "False", "False")
+                + Item(visibleOnly, "false", "true") + Item(full, "True", "True") + Item(enabledOnly, " true ", "False") + Item(none, "False", "False")
                 + "</Items></Body>");
 
             LockdownConfiguration.InitLockdownReference(file);
@@ -99,8 +99,7 @@ namespace CsTests
 
             XMLSelectionSet set = (XMLSelectionSet)Assert.Single(format.SelectionSets);
             Assert.Equal("Files", set.Name);
-            // TypeNames holds untyped items, which XmlSerializer reads as the element's nodes.
-            Assert.Equal(new[] { "System.IO.FileInfo", "System.IO.DirectoryInfo" }, set.TypeNames.Cast<XmlNode[]>().Select(nodes => nodes[0].Value));
+            Assert.Equal(new object[] { "System.IO.FileInfo", "System.IO.DirectoryInfo" }, set.TypeNames.ToArray());
 
             XMLControl header = (XMLControl)Assert.Single(format.Controls);
             Assert.Equal("Header", header.Name);

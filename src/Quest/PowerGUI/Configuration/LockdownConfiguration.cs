@@ -31,7 +31,7 @@ namespace Quest.PowerGUI.Configuration
                 reader.Read();
                 reader.ReadStartElement("Body");
                 reader.ReadStartElement("Items");
-                while (reader.ReadToFollowing("Item"))
+                while (reader.IsStartElement("Item") || reader.ReadToFollowing("Item"))
                 {
                     //GUID
                     string guid = reader.GetAttribute("Guid");

@@ -19,7 +19,7 @@ namespace Quest.PowerGUI.Configuration.Format
 
         ArrayList m_TypeNames;
         [XmlArray("TypeNames")]
-        [XmlArrayItem("TypeName")]
+        [XmlArrayItem("TypeName", typeof(string))]
         public ArrayList TypeNames
         {
             get { return m_TypeNames; }

@@ -38,9 +38,8 @@ namespace Quest.PowerGUI.Configuration.XML
             {
                 this.RequireSelection = to.RequireSelection;
                 this.DisplayResults = to.DisplayResults;
-                // This shares the source's list instead of copying it, unlike CreateCopy, which
-                // clones it.
-                _lstTypes = to.ListTypes;
+                // ListTypes copies the source's types, so the two items do not share one list.
+                ListTypes = to.ListTypes;
             }
             IActionItemConverter toConverted = from as IActionItemConverter;
             if (toConverted != null)

@@ -80,10 +80,10 @@ namespace Quest.PowerGUI.Configuration.XML
 		{
 			get
             {
-                // Format is "NodeType@Type" with the default NodeType prefix left out. For
-                // example, a NodeType named X with type "Foo" gives "X@Foo"; the default NodeType
-                // with "Foo" gives "Foo".
-                string type = (NodeType == default(NodeTypeEnum) ? string.Empty : NodeType + "@") + m_Type;
+                // Format is "NodeType@Type" with the default NodeType prefix left out, unless the
+                // type itself holds "@". For example, a NodeType named X with type "Foo" gives
+                // "X@Foo"; the default NodeType with "Foo" gives "Foo".
+                string type = (NodeType == default(NodeTypeEnum) && (m_Type == null || !m_Type.Contains("@")) ? string.Empty : NodeType + "@") + m_Type;
                 return !string.IsNullOrEmpty(type) && !string.IsNullOrEmpty(type.Trim())
                     ? type.Trim()
                     : null;
