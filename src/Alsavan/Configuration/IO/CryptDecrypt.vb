@@ -20,17 +20,17 @@ Friend Class CryptDecrypt
             Dim msEncrypt As New MemoryStream
 
             'create an CryptoStream for execution encrypt the data
-            Dim csEncryptMD5 As New CryptoStream(msEncrypt, ed, CryptoStreamMode.Write)
+            Dim csEncrypt As New CryptoStream(msEncrypt, ed, CryptoStreamMode.Write)
 
-            csEncryptMD5.Write(buffer, 0, buffer.Length) 'encrypt & write the data to the crypto stream
-            csEncryptMD5.FlushFinalBlock()
+            csEncrypt.Write(buffer, 0, buffer.Length) 'encrypt & write the data to the crypto stream
+            csEncrypt.FlushFinalBlock()
 
             'read all data
             Dim enc_data(CInt(msEncrypt.Length - 1)) As Byte
             msEncrypt.Position = 0
             msEncrypt.Read(enc_data, 0, CInt(msEncrypt.Length))
 
-            csEncryptMD5.Close()
+            csEncrypt.Close()
             Return enc_data
         Catch ex As Exception
             Throw
@@ -48,21 +48,21 @@ Friend Class CryptDecrypt
             Dim ed As ICryptoTransform = cspTripleDES.CreateDecryptor(key, _iv)
 
             'create a memory stream to save the decrypted data
-            Dim msEncrypt As New MemoryStream
+            Dim msDecrypt As New MemoryStream
 
-            'create an encrypt-stream for execution decrypt the data
-            Dim csEncryptMD5 As New CryptoStream(msEncrypt, ed, CryptoStreamMode.Write)
+            'create an CryptoStream for execution decrypt the data
+            Dim csDecrypt As New CryptoStream(msDecrypt, ed, CryptoStreamMode.Write)
 
-            csEncryptMD5.Write(buffer, 0, buffer.Length) 'decrypt & write the decrypted data to the crypto stream
-            csEncryptMD5.FlushFinalBlock()
+            csDecrypt.Write(buffer, 0, buffer.Length) 'decrypt & write the decrypted data to the crypto stream
+            csDecrypt.FlushFinalBlock()
 
             'read all data
-            Dim enc_data(CInt(msEncrypt.Length - 1)) As Byte
-            msEncrypt.Position = 0
-            msEncrypt.Read(enc_data, 0, CInt(msEncrypt.Length))
+            Dim dec_data(CInt(msDecrypt.Length - 1)) As Byte
+            msDecrypt.Position = 0
+            msDecrypt.Read(dec_data, 0, CInt(msDecrypt.Length))
 
-            csEncryptMD5.Close()
-            Return enc_data
+            csDecrypt.Close()
+            Return dec_data
         Catch ex As Exception
             Return Nothing
         End Try
@@ -70,11 +70,11 @@ Friend Class CryptDecrypt
 
     Public Function Crypt(ByVal text As String, ByVal key As String) As String
         Dim bits() As Byte
-        Dim text_b() As Byte = ConvertKeyToByteArray(key)
+        Dim key_b() As Byte = ConvertKeyToByteArray(key)
         Dim ue As New UTF8Encoding
 
         bits = ue.GetBytes(text)
-        bits = TripleDES_Encrypt(bits, text_b)
+        bits = TripleDES_Encrypt(bits, key_b)
         ue = Nothing
 
         Crypt = System.Convert.ToBase64String(bits)
@@ -82,10 +82,10 @@ Friend Class CryptDecrypt
 
     Public Function Decrypt(ByVal b64text As String, ByVal key As String) As String
         Dim bits() As Byte
-        Dim text_b() As Byte = ConvertKeyToByteArray(key)
+        Dim key_b() As Byte = ConvertKeyToByteArray(key)
 
         bits = System.Convert.FromBase64String(b64text)
-        bits = TripleDES_Decrypt(bits, text_b)
+        bits = TripleDES_Decrypt(bits, key_b)
         If bits Is Nothing Then Return String.Empty
         Dim ue As New UTF8Encoding
         Decrypt = ue.GetString(bits)
@@ -95,7 +95,7 @@ Friend Class CryptDecrypt
     Public Function LoadAndDecrypt(ByVal filename As String, ByVal key As String) As MemoryStream
         If Not File.Exists(filename) Then Return Nothing
 
-        Dim text_b() As Byte = ConvertKeyToByteArray(key)
+        Dim key_b() As Byte = ConvertKeyToByteArray(key)
         CheckIfIsWeakKey(key)
 
 
@@ -119,7 +119,7 @@ Friend Class CryptDecrypt
         br.Close() : br = Nothing
         fs.Close() : fs = Nothing
 
-        Dim bits() As Byte = TripleDES_Decrypt(memsrm.ToArray, text_b)
+        Dim bits() As Byte = TripleDES_Decrypt(memsrm.ToArray, key_b)
 
         memsrw.Close() : memsrw = Nothing
         memsrm.Close() : memsrm = Nothing
