@@ -244,32 +244,20 @@ Public Class ConfigSection
     Function GetSize(ByVal key As String, Optional ByVal defval As Object = Nothing) As Size
         Try
             Dim _itemnode As XmlNode = _node.SelectSingleNode("item[@key='" + key + "']")
-            If _itemnode Is Nothing Then Return defval Else GoTo GoOnGetSize
-GoOnGetSize:
-            Dim tmp As New Size
-            Dim sz As Size = New Size(New Point(CInt(GetAttribute(_itemnode, "width")), CInt(GetAttribute(_itemnode, "height"))))
-            tmp = sz
-            Return tmp
+            If _itemnode Is Nothing Then Return defval
+            Return New Size(New Point(CInt(GetAttribute(_itemnode, "width")), CInt(GetAttribute(_itemnode, "height"))))
         Catch ex As Exception
             Return defval
-        Finally
-
         End Try
     End Function
 
     Function GetPoint(ByVal key As String, Optional ByVal defval As Object = Nothing) As Point
         Try
             Dim _itemnode As XmlNode = _node.SelectSingleNode("item[@key='" + key + "']")
-            If _itemnode Is Nothing Then Return defval Else GoTo GoOnGetPoint
-GoOnGetPoint:
-            Dim tmp As New Point
-            Dim sz As Point = New Point(CInt(GetAttribute(_itemnode, "x")), CInt(GetAttribute(_itemnode, "y")))
-            tmp = sz
-            Return tmp
+            If _itemnode Is Nothing Then Return defval
+            Return New Point(CInt(GetAttribute(_itemnode, "x")), CInt(GetAttribute(_itemnode, "y")))
         Catch ex As Exception
             Return defval
-        Finally
-
         End Try
     End Function
 #End Region
@@ -284,7 +272,7 @@ GoOnGetPoint:
         Dim tmp As String = InternalGet(key)
         If tmp Is Nothing Then
             If defval = 0 Then
-                Dim tmp2 As New Color : tmp2 = Nothing : Return tmp2
+                Return Nothing
             Else
                 Return Color.FromArgb(defval)
             End If
@@ -294,7 +282,7 @@ GoOnGetPoint:
             Return Color.FromArgb(CInt(tmp))
         Catch ex As Exception
             If defval = 0 Then
-                Dim tmp2 As New Color : tmp2 = Nothing : Return tmp2
+                Return Nothing
             Else
                 Return Color.FromArgb(defval)
             End If
