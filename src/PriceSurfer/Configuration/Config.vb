@@ -106,13 +106,9 @@ Public Class Config
     'New Code for Database
     Public Shared ReadOnly Property ConnectionString() As String
         Get
-            Dim strReturn As String
-
             ' Read afresh from Client.config on every access. A missing key yields an empty
             ' string.
-            strReturn = ReadFromConfig("ConnectionString")
-
-            Return strReturn
+            Return ReadFromConfig("ConnectionString")
         End Get
     End Property
 
@@ -142,7 +138,7 @@ Public Class Config
             ' Value is the folder that holds Client.config, so "C:\PS" gives
             ' "C:\PS\Client.config". Every read and write loads this path, so set it before any
             ' other setting is touched.
-            ConFileName = CStr(Value) & "\Client.config"
+            ConFileName = Value & "\Client.config"
 
             ' The title is read only here and then cached. Load runs on the new path, so this
             ' throws if the file is not in that folder.
@@ -556,7 +552,6 @@ Public Class Config
     ''' </summary>
     Public Shared Function GetOperatingSystemVersion() As String
         Try
-            Dim strOSVer As String
             Dim osVer As OperatingSystem
             osVer = System.Environment.OSVersion
 
@@ -566,8 +561,7 @@ Public Class Config
                         Case 0
                             Return "Windows 95"
                         Case 10
-                            strOSVer = osVer.Version.Build.ToString
-                            If strOSVer = "2222" Then
+                            If osVer.Version.Build = 2222 Then
                                 Return "Windows 98 Second Edition"
                             Else
                                 Return "Windows 98"
