@@ -60,16 +60,16 @@ namespace ContentManager.Configuration
                 {
                     // The path is built from the directory of the assembly that calls this getter,
                     // not from the entry assembly.
-                    string version = Path.Combine(Path.GetDirectoryName(Assembly.GetCallingAssembly().Location), Settings.Default.ConfigDirName + "/version.ini");
-                    if (File.Exists(version))
+                    string versionFile = Path.Combine(Path.GetDirectoryName(Assembly.GetCallingAssembly().Location), Settings.Default.ConfigDirName + "/version.ini");
+                    if (File.Exists(versionFile))
                     {
                         // When version.ini exists, each key missing from it falls back to the
                         // default given here, so a partial file still yields a full four-part
                         // version.
-                        Major = GetPrivateProfileInt("Version", "Major", 1, version);
-                        Minor = GetPrivateProfileInt("Version", "Minor", 8, version);
-                        Revision = GetPrivateProfileInt("Version", "Revision", 5, version);
-                        Build = GetPrivateProfileInt("Version", "Build", 0, version);
+                        Major = GetPrivateProfileInt("Version", "Major", 1, versionFile);
+                        Minor = GetPrivateProfileInt("Version", "Minor", 8, versionFile);
+                        Revision = GetPrivateProfileInt("Version", "Revision", 5, versionFile);
+                        Build = GetPrivateProfileInt("Version", "Build", 0, versionFile);
                     }
                     else
                     {
